@@ -690,7 +690,7 @@ Public Class RptMT0223_Out
 
                         End If
 
-                        If .gudt項目Data(intLoopCnt).mintFlag = 10 Or .gudt項目Data(intLoopCnt).mintFlag = 10 Then
+                        If .gudt項目Data(intLoopCnt).mintFlag = 10 Or .gudt項目Data(intLoopCnt).mintFlag = 11 Then
                             intJ = intJ + 1
                             Row_Tit = dtbTitle.NewRow()
 
