@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Xml.Serialization
 
 ''' <summary>
-''' A hidden host. The designer makes it disabled, 104 by 19, with no taskbar entry. The working
+''' A hidden host. The designer makes it 104 by 19, with no taskbar entry. The working
 ''' screen is gFrmプリント範囲, opened modally from Shown, and this form's handlers do the data work.
 ''' </summary>
 Public Class mFrmMT0223
@@ -254,6 +254,7 @@ Public Class mFrmMT0223
 
         '画面定義ファイル読み込み
         Call subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub                    '画面定義エラーで終了
 
 
         'システム情報の内容を取得
@@ -292,6 +293,8 @@ Public Class mFrmMT0223
         '' フォーム初期設定
         ''-------------------------------------------------------------------------------
         Dim intI As Integer
+
+        If Me.IsDisposed Then Exit Sub                    '画面定義エラーで終了済み
 
         ' Copies the definitions into gFrmプリント範囲, wires its events back to the handlers here and
         ' shows it modally.

@@ -97,7 +97,7 @@ Public Module TestHelper
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             If TypeOf frm Is mFrmMT0223 OrElse TypeOf frm Is Frmプリント範囲 OrElse TypeOf frm Is Frm集計明細 Then Continue For
             If frm.GetType.Name.Contains("MessageBox") Then
-                gMsgBoxes.Add(String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text)
+                gMsgBoxes.Add(CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
                 frm.Close()
             ElseIf gOnWindow IsNot Nothing Then
                 gOnWindow(frm)
