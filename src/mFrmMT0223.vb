@@ -1970,8 +1970,8 @@ Err_End:
             dROW_Find.Item("NAME") = gItemData.strName                          'TENPOJAN_NAME
             dROW_Find.Item("BUMON") = gItemData.intBumon                        'TENPOJAN_KOSU
             dROW_Find.Item("MAKER") = gItemData.intMaker                        'TENPOJAN_COUNT
-            dROW_Find.Item("SIIRE") = gItemData.intTeika                        'TENPOJAN_DKEIN
-            dROW_Find.Item("TEIKA") = gItemData.intSiire                        'TENPOJAN_RITU
+            dROW_Find.Item("SIIRE") = gItemData.intSiire                        'TENPOJAN_RITU
+            dROW_Find.Item("TEIKA") = gItemData.intTeika                        'TENPOJAN_DKEIN
 
             dROW_Find.Item("BUNRI") = gItemData.intBunri                        '分類
 
