@@ -1943,6 +1943,7 @@ Err_End:
                 .mudtBUMON(0).mintKAISYA = gintIni会社
                 .mudtBUMON(0).mintCD = gItemData.intBumon
                 If .fnc部門_get = True Then
+                    gItemData.intBunri = .mudtBUMON(0).mintGRUP                         '分類
 
                     przDRow = gdtbBumon_H.NewRow()
                     przDRow.Item("BUMON") = gItemData.intBumon                          '部門
