@@ -2522,6 +2522,10 @@ Err_End:
                     End If
                 End If
             End If
+
+            If gudt項目Data(19).mintFlag = 10 Or gudt項目Data(19).mintFlag = 11 Then
+                Call sub季節_範囲_To_集計()
+            End If
         End With
     End Sub
 
