@@ -87,24 +87,30 @@ Public Class Frm集計明細
     ''' <summary>
     ''' 表示されたら抽出を別スレッドで実行し、終われば閉じる（中止・ＤＢエラーは gblnCancel）
     ''' </summary>
-    Private Async Sub Frm集計明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub Frm集計明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         Dim dtbOut As New DataTable
         gblnCancel = False
         btn中止.Enabled = True
-        Try
-            mcmd = fncCommand()
-            Await Task.Run(Sub()
-                               Using da As New Npgsql.NpgsqlDataAdapter(mcmd)
-                                   da.Fill(dtbOut)
-                               End Using
-                           End Sub)
-        Catch ex As Exception
-            If gblnCancel = False Then
-                MsgBox(ex.Message)
-            End If
-            gblnCancel = True
-        End Try
-        mcmd?.Dispose()
+        mcmd = fncCommand()
+        Task.Run(Sub()
+                     Dim strErr As String = ""
+                     Try
+                         Using da As New Npgsql.NpgsqlDataAdapter(mcmd)
+                             da.Fill(dtbOut)
+                         End Using
+                     Catch ex As Exception
+                         strErr = ex.Message
+                     End Try
+                     Me.BeginInvoke(Sub() subEnd(dtbOut, strErr))
+                 End Sub)
+    End Sub
+
+    Private Sub subEnd(ByVal dtbOut As DataTable, ByVal strErr As String)
+        If strErr <> "" And gblnCancel = False Then
+            MsgBox(strErr)
+        End If
+        gblnCancel = gblnCancel Or strErr <> ""
+        mcmd.Dispose()
         mcmd = Nothing
         gudtOutTable_1 = dtbOut
         Me.Close()
