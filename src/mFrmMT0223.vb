@@ -2143,10 +2143,9 @@ Err_End:
 
                 Case 1
                     ' The staff number from the dialog is copied back before closing, so
-                    ' FormClosed saves it.
+                    ' FormClosed saves it. Shown closes this form once the screen is closed.
                     glngIni担当者 = .glngIni担当者
                     .Close()
-                    Me.Close()
 
                 Case 5 'プレビュー
 
