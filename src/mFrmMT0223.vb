@@ -1946,6 +1946,7 @@ Err_End:
                 .mudtBUMON(0).mintKAISYA = gintIni会社
                 .mudtBUMON(0).mintCD = gItemData.intBumon
                 If .fnc部門_get = True Then
+                    gItemData.intBunri = .mudtBUMON(0).mintGRUP                         '分類
 
                     przDRow = gdtbBumon_H.NewRow()
                     przDRow.Item("BUMON") = gItemData.intBumon                          '部門
@@ -1973,8 +1974,8 @@ Err_End:
             dROW_Find.Item("NAME") = gItemData.strName                          'TENPOJAN_NAME
             dROW_Find.Item("BUMON") = gItemData.intBumon                        'TENPOJAN_KOSU
             dROW_Find.Item("MAKER") = gItemData.intMaker                        'TENPOJAN_COUNT
-            dROW_Find.Item("SIIRE") = gItemData.intTeika                        'TENPOJAN_DKEIN
-            dROW_Find.Item("TEIKA") = gItemData.intSiire                        'TENPOJAN_RITU
+            dROW_Find.Item("SIIRE") = gItemData.intSiire                        'TENPOJAN_RITU
+            dROW_Find.Item("TEIKA") = gItemData.intTeika                        'TENPOJAN_DKEIN
 
             dROW_Find.Item("BUNRI") = gItemData.intBunri                        '分類
 
@@ -2143,10 +2144,9 @@ Err_End:
 
                 Case 1
                     ' The staff number from the dialog is copied back before closing, so
-                    ' FormClosed saves it.
+                    ' FormClosed saves it. Shown closes this form once the screen is closed.
                     glngIni担当者 = .glngIni担当者
                     .Close()
-                    Me.Close()
 
                 Case 5 'プレビュー
 
@@ -2523,6 +2523,10 @@ Err_End:
                         .gPara基本(28).lngTo = CLng(gFrmプリント範囲.txtサイズFrom.Text)
                     End If
                 End If
+            End If
+
+            If gudt項目Data(19).mintFlag = 10 Or gudt項目Data(19).mintFlag = 11 Then
+                Call sub季節_範囲_To_集計()
             End If
         End With
     End Sub
