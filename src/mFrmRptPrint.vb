@@ -15,6 +15,7 @@ Public Class mFrmRptPrint
         Select Case gintPrintType
             Case 1      'プレビュー
                 Viewer1.Document = rpt.Document
+                Viewer1.Select(0, 0)
             Case 2      '即印字
                 If Len(Trim(gstrPrinterNm)) > 0 Then
                     rpt.Document.Print(gstrPrinterNm)
