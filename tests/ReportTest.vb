@@ -141,7 +141,6 @@ Public Class ReportTest
         Assert.Equal({"ＰＤＦ出力中...", "ＰＤＦ出力をキャンセルしました。"}, lstMsg)
         Try
             Assert.StartsWith("%PDF-", File.ReadAllText(strPdf))
-            If Not File.Exists("/usr/bin/pdftotext") Then Return   'poppler-utils reads the pages where it is installed
             Dim psi As New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & strPdf & """ -") With {
                 .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .StandardOutputEncoding = Encoding.UTF8}
             Using prc As Diagnostics.Process = Diagnostics.Process.Start(psi)

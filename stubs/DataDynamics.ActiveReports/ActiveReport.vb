@@ -295,7 +295,7 @@ Namespace DataDynamics.ActiveReports
             Me.ReadOnly = True
             WordWrap = False
             ScrollBars = System.Windows.Forms.ScrollBars.Both
-            Font = New Font(FontFamily.GenericMonospace, 9)
+            Font = New Font("IPAGothic", 9)   '半角1・全角2桁の等幅（無ければ既定の書体）
         End Sub
 
         Public Property Document As Global.DataDynamics.ActiveReports.Document.Document
