@@ -8,7 +8,10 @@ Public Class CommonTest
     <Fact>
     Public Sub Load_writes_the_definition_file_when_absent_and_reads_it_back()
         File.Delete(mstrDefFile)
+        subSql("DELETE FROM SYSTM; DELETE FROM SNAME WHERE MAIN = 999; INSERT INTO SYSTM VALUES (1, 4, 20); INSERT INTO SNAME VALUES (1, 999, 40, '', 1)")
         subRun(Sub() Assert.Equal("発 注 検 討 表", gudt項目Data(0).mstrMemo1.TrimEnd))
+        subLoadRows()
+        Assert.Equal({4, 20, 1}, {gint期首, gint締日, gintSyohnTenpoLock})
         Assert.True(File.Exists(mstrDefFile))
         Assert.Equal(1, gudt項目Data(1).mintFlag)
         Assert.Equal(99999, gudt項目Data(1).mlngInitTo)
