@@ -22,6 +22,12 @@ Public Class ReportTest
                         If TypeOf frm Is FrmMT0223_設定 Then
                             frm.Controls.OfType(Of ComboBox).First.Text = strPrinter
                             CType(frm.AcceptButton, Button).PerformClick()
+                        ElseIf TypeOf frm Is Frm自由選択 Then                            'every code ticked
+                            Dim lst As CheckedListBox = frm.Controls.OfType(Of CheckedListBox).First
+                            For intI As Integer = 0 To lst.Items.Count - 1
+                                lst.SetItemChecked(intI, True)
+                            Next
+                            CType(frm.AcceptButton, Button).PerformClick()
                         ElseIf Not TypeOf frm Is mFrmRptPrint Then
                             frm.Close()
                         ElseIf frm.Controls.OfType(Of TextBox).First.Text <> "" Then   'プレビュー
@@ -56,12 +62,14 @@ Public Class ReportTest
 
     <Fact>
     Public Sub F5_previews_each_store_then_the_store_totals()
-        ' 部門 and 店舗 swap places on the screen: the conditions follow the screen position, not the item number
+        ' 部門 and 店舗 swap places on the screen: the conditions follow the screen position, not the item number;
+        ' 店舗 is a free selection of flag 11 (every store ticked)
         subReport(Sub()
                       subRun(Sub()
                              End Sub)
                       Dim strText As String = File.ReadAllText(mstrDef, sjis)
                       strText = Regex.Replace(strText, "(<Xml店舗>([^,]*,){5})0110", "${1}0250")
+                      strText = Regex.Replace(strText, "(<Xml店舗>[^,]*,[^,]*,)0001", "${1}0011")
                       File.WriteAllText(mstrDef, Regex.Replace(strText, "(<Xml部門>([^,]*,){5})0250", "${1}0110"), sjis)
                   End Sub, Nothing,
                   Sub()
@@ -74,7 +82,7 @@ Public Class ReportTest
         Dim intHead As Integer = Array.IndexOf(strLines, "店舗: 1 本店")
         Assert.StartsWith("印字日時 : ", strLines(intHead - 2))
         Assert.Equal({"部門: 0 ～ 9999 メーカー: 0 ～ 999999999", "基準日付: 2026/12/15 対象在庫 : -100 ～ 99999",
-                      "分類: 0 ～ 9999", "店舗コード: 0 ～ 99999", "仕入先: 0 ～ 999999", Strings.StrDup(173, "-"),
+                      "分類: 0 ～ 9999", "店舗コード: 自由選択", "仕入先: 0 ～ 999999", Strings.StrDup(173, "-"),
                       "順位 商品 商品名称 メーカー メーカー名称 分類 部門 希望価 4週前 ３週前 2週前 １週前 今週 実績 現在庫",
                       "1 1 4901000000059 緑茶500ml 503 アオバ食品 3 30 140 140 6 7 9 8 10 40 84"}, strLines.Skip(intHead + 1).Take(8))
         ' ties of the five-week total (10 and 5) hide the rank of the second product
