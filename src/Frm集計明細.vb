@@ -92,17 +92,24 @@ Public Class Frm集計明細
         gblnCancel = False
         btn中止.Enabled = True
         mcmd = fncCommand()
-        Task.Run(Sub()
-                     Dim strErr As String = ""
-                     Try
-                         Using da As New Npgsql.NpgsqlDataAdapter(mcmd)
-                             da.Fill(dtbOut)
-                         End Using
-                     Catch ex As Exception
-                         strErr = ex.Message
-                     End Try
-                     Me.BeginInvoke(Sub() subEnd(dtbOut, strErr))
-                 End Sub)
+        Dim tskRun = Task.Run(Function()
+                                  Try
+                                      Using da As New Npgsql.NpgsqlDataAdapter(mcmd)
+                                          da.Fill(dtbOut)
+                                      End Using
+                                  Catch ex As Exception
+                                      Return ex.Message
+                                  End Try
+                                  Return ""
+                              End Function)
+        'Mono drops a BeginInvoke from the worker inside this modal loop: a timer tick ends the run
+        Dim tmrEnd As New Timer With {.Interval = 50}
+        AddHandler tmrEnd.Tick, Sub()
+                                    If Not tskRun.IsCompleted Then Exit Sub
+                                    tmrEnd.Dispose()
+                                    subEnd(dtbOut, tskRun.Result)
+                                End Sub
+        tmrEnd.Start()
     End Sub
 
     Private Sub subEnd(ByVal dtbOut As DataTable, ByVal strErr As String)
