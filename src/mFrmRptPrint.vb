@@ -22,11 +22,23 @@ Public Class mFrmRptPrint
                 Else
                     rpt.Document.Print(gstrIniプリンター)
                 End If
-                Me.Close()
+                subClose()
             Case 3      'ＰＤＦ
                 rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                subClose()
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Mono ignores Close inside Shown: the window closes on the next timer tick.
+    ''' </summary>
+    Private Sub subClose()
+        Dim tmrClose As New Timer With {.Interval = 50}
+        AddHandler tmrClose.Tick, Sub()
+                                      tmrClose.Dispose()
+                                      Me.Close()
+                                  End Sub
+        tmrClose.Start()
     End Sub
 
 End Class
