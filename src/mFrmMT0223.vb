@@ -434,6 +434,7 @@ Public Class mFrmMT0223
 
             '###view
             .ShowDialog()
+            .Dispose()      'Mono: left to the finalizer, the screen lays out its owned dialogs at exit and crashes
             ' ShowDialog blocks until the dialog closes; closing this form afterwards ends
             ' Application.Run.
             Me.Close()
