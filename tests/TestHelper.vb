@@ -96,9 +96,10 @@ Public Module TestHelper
     Private Sub subAnswerWindows(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             If TypeOf frm Is mFrmMT0223 OrElse TypeOf frm Is Frmプリント範囲 OrElse TypeOf frm Is Frm集計明細 Then Continue For
+            If frm.Modal AndAlso frm.DialogResult <> DialogResult.None Then Continue For     'answered, still closing (window manager)
             If frm.GetType.Name.Contains("MessageBox") Then
                 gMsgBoxes.Add(CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
-                frm.Close()
+                frm.DialogResult = DialogResult.Cancel
             ElseIf gOnWindow IsNot Nothing Then
                 gOnWindow(frm)
             Else
