@@ -459,10 +459,8 @@ Public Class RptMT0223_Out
         End If
 
         ' The rank is printed only when SYUUT differs from the previous row's total, so tied
-        ' totals show one rank. The comparison does not reset at a store change. A new store
-        ' whose first total equals the last total of the previous store also has its rank
-        ' hidden.
-        If intbackSyuuT = CInt(Me.lblSYUUT.Text) Then
+        ' totals show one rank. Rank 1 starts a store's ranking and is always printed.
+        If intbackSyuuT = CInt(Me.lblSYUUT.Text) AndAlso Me.lblORDER.Text <> "1" Then
             Me.lblORDER.Visible = False
         Else
             Me.lblORDER.Visible = True
