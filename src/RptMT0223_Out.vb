@@ -287,7 +287,7 @@ Public Class RptMT0223_Out
     ''' Runs once before the first FetchData. It fills the header labels, registers the data
     ''' fields and seeds the progress bar maximum.
     ''' </summary>
-    Private Sub RptMt0713_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
+    Private Sub RptMT0223_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
 
         ' When the total-page option is 1, the page number and its caption are hidden. The
         ' total box then counts across the whole report, and its label moves left to take the
@@ -355,7 +355,7 @@ Public Class RptMT0223_Out
     ''' Supplies one gdtbMain row per call. Setting EOF True ends the detail band. With an empty
     ''' table this happens on the first call, and only the header prints.
     ''' </summary>
-    Private Sub RptMt0713_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptMT0223_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
 
         Dim intLoopCount As Integer
