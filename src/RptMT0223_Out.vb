@@ -22,14 +22,14 @@ Public Class RptMT0223_Out
     ''' Stripe counter for Detail_Format. DataInitialize sets it to 0, so the first detail row
     ''' printed is the shaded one.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintStripe As Integer = 1
     Dim mintGyo As Integer
     Dim mintDataMax As Integer
     ''' <summary>
     ''' Taken once, when the instance is built. Rows added to gdtbMain afterwards are never
     ''' fetched, and the progress bar maximum uses this same count.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     Dim mintMaxPage As Integer
     Dim mintPage As Integer
     Dim mbln1LinePrint As Boolean
@@ -38,8 +38,7 @@ Public Class RptMT0223_Out
     Dim mintInitFlag As Integer
     Dim Row_M As DataRow
     ''' <summary>
-    ''' SYUUT of the previously formatted detail row. It starts at 0, so a first row whose total
-    ''' is 0 also has its rank hidden.
+    ''' SYUUT of the previously formatted detail row. It starts at 0.
     ''' </summary>
     Dim intbackSyuuT As Integer
 
@@ -135,7 +134,7 @@ Public Class RptMT0223_Out
     Private lblMAKER As DataDynamics.ActiveReports.Label
     Private lblSYOHN As DataDynamics.ActiveReports.Label
     Private lblORDER As DataDynamics.ActiveReports.Label
-    Private lblNmae As DataDynamics.ActiveReports.Label
+    Private lblName As DataDynamics.ActiveReports.Label
     Private lblSYOHNNM As DataDynamics.ActiveReports.Label
     Private lblMakerNM As DataDynamics.ActiveReports.Label
     Private lblZAIKO As DataDynamics.ActiveReports.Label
@@ -266,7 +265,7 @@ Public Class RptMT0223_Out
         Me.lblMAKER = Me.Detail.Controls.Item(1)
         Me.lblSYOHN = Me.Detail.Controls.Item(2)
         Me.lblORDER = Me.Detail.Controls.Item(3)
-        Me.lblNmae = Me.Detail.Controls.Item(4)
+        Me.lblName = Me.Detail.Controls.Item(4)
         Me.lblSYOHNNM = Me.Detail.Controls.Item(5)
         Me.lblMakerNM = Me.Detail.Controls.Item(6)
         Me.lblZAIKO = Me.Detail.Controls.Item(7)
@@ -332,7 +331,7 @@ Public Class RptMT0223_Out
         Me.Fields.Add("YEAR")
 
         'ページヘッダー項目の設定
-        i = 0
+        mintStripe = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -347,7 +346,7 @@ Public Class RptMT0223_Out
 
         ' Slot 0 is the progress bar maximum and slot 1 is the current position, set in
         ' FetchData. Both are counts of gdtbMain rows.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
 
@@ -358,34 +357,30 @@ Public Class RptMT0223_Out
     Private Sub RptMT0223_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
 
-        Dim intLoopCount As Integer
-
-
         Dim intTenpo As Integer                 '店舗ＣＤ
         Dim lngSyohn As Long                    '商品ラベル
-        Dim Row2 As DataRow
+        Dim Row_Data As DataRow
 
-        intLoopCount = 0
         '終了判定（全データ終了たら、データイベントの終了）
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
 
-        Row2 = gdtbMain.Rows(mintI)
+        Row_Data = gdtbMain.Rows(mintI)
         ' CInt and CLng throw on DBNull or non-numeric values. Every row must carry a store
         ' and a product code.
-        intTenpo = CInt(Row2("TENPO"))
-        lngSyohn = CLng(Row2("SYOHN"))
+        intTenpo = CInt(Row_Data("TENPO"))
+        lngSyohn = CLng(Row_Data("SYOHN"))
 
         ' Store code 99999 marks the all-store total row. It gets a fixed caption instead of a
         ' name lookup, and its code label is hidden. The same 99999 means "all stores" in the
         ' range header.
         If intTenpo = 99999 Then
 
-            Me.Fields("TENPOCD").Value = Format(Row2("TENPO"), "####0")
+            Me.Fields("TENPOCD").Value = Format(Row_Data("TENPO"), "####0")
             Me.Fields("TENPONM").Value = "店舗合計"
-            Me.Fields("TCD").Value = Format(Row2("TENPO"), "####0")
+            Me.Fields("TCD").Value = Format(Row_Data("TENPO"), "####0")
             Me.Fields("TNM").Value = "店舗合計"
             ' This label is a report-wide control, so the flag set here stays in force until
             ' the next row sets it again. Both branches must keep setting it.
@@ -393,38 +388,38 @@ Public Class RptMT0223_Out
 
         Else
 
-            Me.Fields("TENPOCD").Value = Format(Row2("TENPO"), "####0")
+            Me.Fields("TENPOCD").Value = Format(Row_Data("TENPO"), "####0")
             ' The name lookup runs twice for the same code, once for TENPONM and once for TNM.
-            Me.Fields("TENPONM").Value = fncTenpo_Nm_Get(CInt(Row2("TENPO")))
-            Me.Fields("TCD").Value = Format(Row2("TENPO"), "####0")
-            Me.Fields("TNM").Value = fncTenpo_Nm_Get(CInt(Row2("TENPO")))
+            Me.Fields("TENPONM").Value = fncTenpo_Nm_Get(CInt(Row_Data("TENPO")))
+            Me.Fields("TCD").Value = Format(Row_Data("TENPO"), "####0")
+            Me.Fields("TNM").Value = fncTenpo_Nm_Get(CInt(Row_Data("TENPO")))
             Me.lblTENPOCD.Visible = True
 
         End If
 
-        Me.Fields("ORDER").Value = Format(Row2("ORDER"), "####0")
+        Me.Fields("ORDER").Value = Format(Row_Data("ORDER"), "####0")
 
-        ' The maker, name, category, department and price columns are read from Row2 after
+        ' The maker, name, category, department and price columns are read from Row_Data after
         ' this call. Keep them below it so they take whatever it leaves in the row.
-        gSubSyohn_Get(intTenpo, lngSyohn, Row2)
-        Me.Fields("MAKER").Value = Format(Row2("MAKER"), "####0")
-        Me.Fields("MAKERNM").Value = fncMaker_Nm_Get(CInt(Row2("MAKER")))
-        Me.Fields("SYOHN").Value = Format(Row2("SYOHN"), "####0")
-        Me.Fields("SYOHNNM").Value = Row2("NAME")
-        Me.Fields("BUNRI").Value = Format(Row2("BUNRI"), "####0")
-        Me.Fields("BUMON").Value = Format(Row2("BUMON"), "####0")
+        gSubSyohn_Get(intTenpo, lngSyohn, Row_Data)
+        Me.Fields("MAKER").Value = Format(Row_Data("MAKER"), "####0")
+        Me.Fields("MAKERNM").Value = fncMaker_Nm_Get(CInt(Row_Data("MAKER")))
+        Me.Fields("SYOHN").Value = Format(Row_Data("SYOHN"), "####0")
+        Me.Fields("SYOHNNM").Value = Row_Data("NAME")
+        Me.Fields("BUNRI").Value = Format(Row_Data("BUNRI"), "####0")
+        Me.Fields("BUMON").Value = Format(Row_Data("BUMON"), "####0")
         ' "##,##0" adds group separators and keeps one digit. For example, 1234567 prints as
         ' "1,234,567" and 0 prints as "0".
-        Me.Fields("UKIN").Value = Format(Row2("UKIN"), "##,##0")
+        Me.Fields("UKIN").Value = Format(Row_Data("UKIN"), "##,##0")
 
-        Me.Fields("SYUUT").Value = Format(Row2("SYUUT"), "##,##0")
-        Me.Fields("SYUU4").Value = Format(Row2("SYUU4"), "##,##0")
-        Me.Fields("SYUU3").Value = Format(Row2("SYUU3"), "##,##0")
-        Me.Fields("SYUU2").Value = Format(Row2("SYUU2"), "##,##0")
-        Me.Fields("SYUU1").Value = Format(Row2("SYUU1"), "##,##0")
-        Me.Fields("SYUU0").Value = Format(Row2("SYUU0"), "##,##0")
-        Me.Fields("ZAIKO").Value = Format(Row2("ZAIKO"), "##,##0")
-        Me.Fields("YEAR").Value = Format(Row2("YEAR"), "##,##0")
+        Me.Fields("SYUUT").Value = Format(Row_Data("SYUUT"), "##,##0")
+        Me.Fields("SYUU4").Value = Format(Row_Data("SYUU4"), "##,##0")
+        Me.Fields("SYUU3").Value = Format(Row_Data("SYUU3"), "##,##0")
+        Me.Fields("SYUU2").Value = Format(Row_Data("SYUU2"), "##,##0")
+        Me.Fields("SYUU1").Value = Format(Row_Data("SYUU1"), "##,##0")
+        Me.Fields("SYUU0").Value = Format(Row_Data("SYUU0"), "##,##0")
+        Me.Fields("ZAIKO").Value = Format(Row_Data("ZAIKO"), "##,##0")
+        Me.Fields("YEAR").Value = Format(Row_Data("YEAR"), "##,##0")
 
         ' The row index advances only after all fields are set. The progress position then
         ' equals the number of rows fetched so far.
@@ -448,14 +443,12 @@ Public Class RptMT0223_Out
 
         Me.Detail.AddBookmark("(店舗:" & Me.lblTENPOCD.Text & ")" & Me.lblTENPONM.Text & "\(商品:" & Me.lblSYOHN.Text & ")" & Me.lblSYOHNNM.Text.Trim)
 
-        Dim oClr As Color
-
-        ' Rows alternate on the stripe counter: even values get Gainsboro. oClr is never
-        ' assigned, so odd rows take the default, empty Color.
-        If i Mod 2 = 0 Then
+        ' Rows alternate on the stripe counter: even values get Gainsboro, odd rows the
+        ' default, empty Color.
+        If mintStripe Mod 2 = 0 Then
             Me.Detail.BackColor = Color.Gainsboro
         Else
-            Me.Detail.BackColor = oClr
+            Me.Detail.BackColor = Color.Empty
         End If
 
         ' The rank is printed only when SYUUT differs from the previous row's total, so tied
@@ -469,7 +462,7 @@ Public Class RptMT0223_Out
         ' lblSYUUT holds the "##,##0" text, such as "1,234". CInt parses the group separator
         ' under the current culture, but a blank value would throw.
         intbackSyuuT = CInt(Me.lblSYUUT.Text)
-        i = i + 1
+        mintStripe = mintStripe + 1
 
     End Sub
 
@@ -484,7 +477,7 @@ Public Class RptMT0223_Out
         Dim intJ As Integer
 
         'タイトル格納テーブル作成用
-        Dim dtbTilet As DataTable = New DataTable()
+        Dim dtbTitle As DataTable = New DataTable()
 
         Dim strOrderby As String        '検索条件設定テーブルの表示順（POSY）
         Dim intMax As Integer
@@ -493,34 +486,34 @@ Public Class RptMT0223_Out
         strOrderby = " POSY "
 
         '検索条件設定用のテーブル作成
-        subdtbTilet_New_Set(dtbTilet)
+        subdtbTitle_New_Set(dtbTitle)
 
         'テーブルに値を格納
         intMax = -1
-        Sub検索条件格納(dtbTilet, intMax)
+        Sub検索条件格納(dtbTitle, intMax)
 
         '値格納後、 指定した順番で再表示
-        Dim dtlTilet As DataView = dtbTilet.DefaultView
+        Dim dtlTitle As DataView = dtbTitle.DefaultView
         ' Clone copies only the columns and their defaults, not the rows.
-        Dim dtblServer As DataTable = dtbTilet.Clone()
+        Dim dtbSorted As DataTable = dtbTitle.Clone()
 
         'ソートをかける
-        dtlTilet.Sort = strOrderby
+        dtlTitle.Sort = strOrderby
 
         '更に１行ずつimportする事で、無事ソート可能に
-        For Each dtlrow As DataRowView In dtlTilet
-            dtblServer.ImportRow(dtlrow.Row)
+        For Each dtlrow As DataRowView In dtlTitle
+            dtbSorted.ImportRow(dtlrow.Row)
         Next
 
-        dtbTilet.Clear()
+        dtbTitle.Clear()
         ' intMax is still valid after the swap, because the copy holds the same number of
         ' rows.
-        dtbTilet = dtblServer
+        dtbTitle = dtbSorted
 
-        Sub検索条件設定(dtbTilet, intMax)
+        Sub検索条件設定(dtbTitle, intMax)
 
         '後処理
-        dtbTilet = Nothing
+        dtbTitle = Nothing
 
         intJ = 2
 
@@ -624,7 +617,7 @@ Public Class RptMT0223_Out
     ''' Adds the columns to the given table. Calling it on a table that already has them throws
     ''' a duplicate-column error.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         With dtbtitle
 
@@ -1085,8 +1078,6 @@ Public Class RptMT0223_Out
 
 
         Dim Row_Tit As DataRow
-        ' This local i hides the class-level stripe counter, so this loop does not disturb the
-        ' row shading.
         Dim i As Integer
 
         For i = 0 To intmax
