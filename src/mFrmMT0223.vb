@@ -1079,8 +1079,6 @@ Public Class mFrmMT0223
 #Region "テキストボックス専用処理"
 
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim int As Integer
-        int = e
 
     End Sub
 #End Region
@@ -1313,7 +1311,6 @@ Public Class mFrmMT0223
         ' mintCSV_Write_Status. 0 writes the file, 1 means the file is in use, 2 means the user
         ' cancelled, and anything else is a failure. The last-used folder is remembered only after
         ' the whole file has been written, and FormClosed saves it into the init settings.
-        Dim FilePath As String
         Dim intRTN As Integer
 
         '初期処理
@@ -1343,7 +1340,6 @@ Public Class mFrmMT0223
         gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
-        FilePath = gobjCommDB.mstrCSV_Write_File_Name
         intRTN = gobjCommDB.mintCSV_Write_Status
 
 
@@ -1604,8 +1600,8 @@ Err_End:
 
                             If CLng(dROW.Item("GSYOHN")) = 0 Then
                             Else
-                                If CDec(dROW.Item("URIALL_KOSU")) >= CDec(gintNowWeek_S) _
-                                    AndAlso CDec(dROW.Item("URIALL_KOSU")) <= CDec(gintNowWeek_E) Then
+                                If CDec(dROW.Item("URIALL_KOSU")) >= gintNowWeek_S _
+                                    AndAlso CDec(dROW.Item("URIALL_KOSU")) <= gintNowWeek_E Then
                                     Call subRowData_Syori(intType, .gudtOutTable_1.Rows(intCNT))
                                 End If
                             End If
@@ -1925,7 +1921,7 @@ Err_End:
         Dim FindKey(1) As Object
         Dim dROW_Find As DataRow
         Dim FindKey_bumon(0) As Object
-        Dim przDRow As DataRow   '対象データ行
+        Dim dROW_Bumon As DataRow   '対象データ行
 
         gItemData.intTenpo = CInt(dRow.Item("GTENPO"))                      '店番
         gItemData.lngJan = CLng(dRow.Item("GSYOHN"))                        '商品
@@ -1940,8 +1936,8 @@ Err_End:
         ' found by fnc部門_get is therefore read once per session. A department that is not found is
         ' not cached, and the lookup repeats for every row that has it.
         FindKey_bumon(0) = gItemData.intBumon                           '項目１
-        przDRow = gdtbBumon_H.Rows.Find(FindKey_bumon)
-        If przDRow Is Nothing Then
+        dROW_Bumon = gdtbBumon_H.Rows.Find(FindKey_bumon)
+        If dROW_Bumon Is Nothing Then
             With gobjBumon
                 Call .sub部門_Clear_All()
                 .mudtBUMON(0).mintKAISYA = gintIni会社
@@ -1949,16 +1945,16 @@ Err_End:
                 If .fnc部門_get = True Then
                     gItemData.intBunri = .mudtBUMON(0).mintGRUP                         '分類
 
-                    przDRow = gdtbBumon_H.NewRow()
-                    przDRow.Item("BUMON") = gItemData.intBumon                          '部門
-                    przDRow.Item("BUNRI") = .mudtBUMON(0).mintGRUP                      '分類
+                    dROW_Bumon = gdtbBumon_H.NewRow()
+                    dROW_Bumon.Item("BUMON") = gItemData.intBumon                          '部門
+                    dROW_Bumon.Item("BUNRI") = .mudtBUMON(0).mintGRUP                      '分類
 
-                    Call gdtbBumon_H.Rows.Add(przDRow)
+                    Call gdtbBumon_H.Rows.Add(dROW_Bumon)
                 End If
 
             End With
         Else
-            gItemData.intBunri = CInt(przDRow.Item("BUNRI"))                        '分類
+            gItemData.intBunri = CInt(dROW_Bumon.Item("BUNRI"))                        '分類
         End If
 
         FindKey(0) = gItemData.intTenpo                                     '項目１1
@@ -2202,9 +2198,7 @@ Err_End:
                                 frmプリント = Nothing
                             End If
                         Else
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
@@ -2219,7 +2213,6 @@ Err_End:
 
             End Select
         End With
-        e = 0
 
 
 
@@ -2300,8 +2293,8 @@ Err_End:
                     End If
                 Else
                     .gPara基本(3).blnWhereFlag = True
-                    .gPara基本(3).lngFrom = CLng(gintIni処理店舗)
-                    .gPara基本(3).lngTo = CLng(gintIni処理店舗)
+                    .gPara基本(3).lngFrom = gintIni処理店舗
+                    .gPara基本(3).lngTo = gintIni処理店舗
                 End If
             End If
 
@@ -2695,7 +2688,6 @@ Err_End:
     ''' status, and the caller renders to the PDF only when the status is 0.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim FilePath As String
         Dim intRTN As Integer
 
         '初期処理
@@ -2707,7 +2699,6 @@ Err_End:
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
 
-        FilePath = gobjCommDB.mstrCSV_Write_File_Name
         intRTN = gobjCommDB.mintCSV_Write_Status
 
         If intRTN = 0 Then                         '0:成功
@@ -2842,7 +2833,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     ' Type 10 fills SYUU0 and SYUUT. With gblnNowWeek set, it also hands gdtbMain
                     ' to FncTANAKAN_SUB_Syori once this week's rows are merged, before any earlier
@@ -2902,7 +2893,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     Call subdtbData_To_dtbMain_Syori(11)
                 Else
@@ -2956,7 +2947,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     Call subdtbData_To_dtbMain_Syori(12)
                 Else
@@ -3010,7 +3001,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     Call subdtbData_To_dtbMain_Syori(13)
                 Else
@@ -3064,7 +3055,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     Call subdtbData_To_dtbMain_Syori(14)
                 Else
@@ -3119,7 +3110,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     Call subdtbData_To_dtbMain_Syori(15)
                 Else
@@ -3183,7 +3174,7 @@ Err_End:
                 .ShowDialog()
 
                 If .gblnCancel = False Then
-                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                    mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                     ' Type 0 adds TOT1_KOSU into ZAIKO. A product with stock but no sales in any
                     ' week gets a new row here, with all week columns at 0.
@@ -3272,7 +3263,7 @@ Err_End:
                     .ShowDialog()
 
                     If .gblnCancel = False Then
-                        mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, CDec(.gudtOutTable_1.Rows.Count))
+                        mdecRec_Cnt = Decimal.Add(mdecRec_Cnt, .gudtOutTable_1.Rows.Count)
 
                         ' This pass fills gdtbSyohn_H, not gdtbMain.
                         Call SubSyohn_To_Syohn_H()
@@ -3286,7 +3277,7 @@ Err_End:
 
         If Fncデータ取得実行 = True Then
             'データ０件時
-            mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
+            mdecRec_Cnt = gdtbMain.Rows.Count
             If mdecRec_Cnt = 0 Then
                 Call SubNo_Data()
                 ' False here stops preview, print, PDF and CSV in gFrmプリント範囲_Out.
