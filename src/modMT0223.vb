@@ -109,7 +109,7 @@ Public Module modMT0223
     End Structure
 
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     Public Structure udtItemData
